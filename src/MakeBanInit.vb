@@ -1,0 +1,40 @@
+Partial Public Class MakeBan
+    Implements IDisposable
+
+    Public Sub New()
+        ReDim hMemhDC(4)
+        ' URDL と BanClear は添字 19 まで読むので 20×20
+        ReDim Ban(19, 19)
+        ReDim RevBan(19, 19)
+        ReDim Ban1(19, 19)
+        ReDim Ban2(19, 19)
+        KomaName = New String() {"Kuroishi", "Shiroishi"}    '0=黒, 1=白
+        WhiteColor = &HFFFFFF
+        Alpha = 128
+        BCL = CInt(BColor)
+        BanColor = ColorTranslator.FromWin32(BCL)
+        SetKomaoto()
+    End Sub
+
+    '碁盤・石場・ドラッグエリアの大きさ
+    Private Sub GetBanSize()
+        KomaWidth = 32
+        KomaHeight = 32
+        KomaBanWidth = 27
+        KomaBanHeight = 27
+        BanX = 60
+        BanY = 50
+        BanWidth = KomaBanWidth * 18
+        BanHeight = KomaBanHeight * 18
+        MyIshiba = New Size(570, BanY)
+        HisIshiba = New Size(10, 543)
+        ' Width と Height は右端・下端（ENdDrag）。半マス外まで受けて 0～18 に丸める
+        DragEaria = New Rectangle(BanX - (KomaBanWidth >> 1), BanY - (KomaBanHeight >> 1),
+                                  BanX + BanWidth + (KomaBanWidth >> 1), BanY + BanHeight + (KomaBanHeight >> 1))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SoundCloas()
+    End Sub
+
+End Class

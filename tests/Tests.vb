@@ -1,0 +1,195 @@
+'IGO のテスト: 実際の Form1 を Mono と Xvfb で動かし、N passed, N failed を出力する
+Module Tests
+    Private Passed, Failed As Integer
+    Private F As Form1
+
+    <STAThread()>
+    Sub Main()
+        F = My_Form1()
+        F.Show()
+        Pump(300)
+        Run("1 起動すると新しい盤が開く", AddressOf StartShowsNewBoard)
+        Run("2 自分の石をドラッグして置く", AddressOf DragOwnStone)
+        Run("3 取った石を数える", AddressOf CaptureStones)
+        Run("4 相手の石場からのドラッグ", AddressOf DragHisStone)
+        Run("5 CreateBan が盤を描く", AddressOf CreateBanPaints)
+        Console.WriteLine(Passed & " passed, " & Failed & " failed")
+        Environment.Exit(If(Failed = 0, 0, 1))
+    End Sub
+
+    Private Function My_Form1() As Form1
+        Return IGO.My.MyProject.Forms.Form1
+    End Function
+
+    Private Sub Run(ByVal Name As String, ByVal Test As Action)
+        Try
+            Test()
+            Passed += 1
+            Console.WriteLine("ok   " & Name)
+        Catch ex As Exception
+            Failed += 1
+            Console.WriteLine("FAIL " & Name & ": " & ex.Message)
+        End Try
+    End Sub
+
+    Private Sub Check(ByVal Cond As Boolean, ByVal What As String)
+        If Not Cond Then Throw New Exception(What)
+    End Sub
+
+    Private Sub Pump(ByVal ms As Integer)
+        Dim Until As Date = Now.AddMilliseconds(ms)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop While Now < Until
+    End Sub
+
+    Private Sub WaitFor(ByVal Cond As Func(Of Boolean), ByVal What As String)
+        Dim Until As Date = Now.AddSeconds(5)
+        Do Until Cond()
+            Check(Now < Until, "timed out: " & What)
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop
+    End Sub
+
+    'マウス操作はフォームの OnMouseXxx を通す（Handles で結ばれたイベントが走る）
+    Private Sub Mouse(ByVal Frm As Form, ByVal What As String, ByVal X As Integer, ByVal Y As Integer)
+        GetType(Control).GetMethod("On" & What, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) _
+            .Invoke(Frm, New Object() {New MouseEventArgs(MouseButtons.Left, 1, X, Y, 0)})
+    End Sub
+
+    Private Sub Drag(ByVal Frm As Form1, ByVal From As Point, ByVal X As Integer, ByVal Y As Integer)
+        Mouse(Frm, "MouseDown", From.X, From.Y)
+        Mouse(Frm, "MouseMove", (From.X + X) \ 2, (From.Y + Y) \ 2)
+        Mouse(Frm, "MouseUp", X, Y)
+    End Sub
+
+    Private Function MyBox(ByVal Frm As Form1) As Point
+        Return New Point(575, Frm.MB.BanY + 5)
+    End Function
+
+    Private ReadOnly HisBox As New Point(20, 550)
+
+    '碁盤の交点 (i, j) に落とす
+    Private Sub DropAt(ByVal Frm As Form1, ByVal From As Point, ByVal i As Integer, ByVal j As Integer)
+        Drag(Frm, From, Frm.MB.BanX + i * Frm.MB.KomaBanWidth, Frm.MB.BanY + j * Frm.MB.KomaBanHeight)
+    End Sub
+
+    Private Function At(ByVal Frm As Form1, ByVal i As Integer, ByVal j As Integer) As String
+        Return Frm.MB.BanDataForSave.Substring(j * 19 + i, 1)
+    End Function
+
+    '"i,j,c;..." の石を置いた盤にする
+    Private Sub SetBoard(ByVal Frm As Form1, ByVal Stones As String)
+        Dim B() As Char = New String("2"c, 361).ToCharArray
+        For Each S As String In Split(Stones, ";")
+            Dim P() As String = Split(S, ",")
+            B(CInt(P(1)) * 19 + CInt(P(0))) = P(2)
+        Next
+        Frm.MB.KomaData = New String(B)
+        Frm.MB.MakeBanData()
+    End Sub
+
+    Private Sub NewGame(ByVal Frm As Form1)
+        Frm.NewGameMenu.PerformClick()
+    End Sub
+
+    Private Sub StartShowsNewBoard()
+        Check(F.Visible AndAlso F.MB.BanForm Is F, "main window not shown with the board")
+        Check(F.MB.BanDataForSave = New String("2"c, 361), "board not empty")
+        Check(F.ClientSize.Width >= 602 AndAlso F.ClientSize.Height >= 575, "window too small: " & F.ClientSize.ToString)
+    End Sub
+
+    Private Sub DragOwnStone()
+        NewGame(F)
+        DropAt(F, MyBox(F), 3, 4)
+        Check(At(F, 3, 4) = CStr(F.MB.MyColor), "stone not placed")
+        Dim Msg() As String = Split(F.MB.SendKomaData, ":")
+        Check(Msg(0) = "SYOUGI_MSG2" AndAlso Msg(1).Length = 361, "message: " & Msg(0))
+        Check(Msg(1).Substring((18 - 4) * 19 + (18 - 3), 1) = "9", "9 mark not on the rotated board")
+        Check(Msg(1).Replace("2", "") = "9" AndAlso Msg(2) = "1", "rotated board or turn wrong")
+        Dim Before As String = F.MB.BanDataForSave
+        DropAt(F, MyBox(F), 3, 4)                        '石のある点
+        Drag(F, MyBox(F), 300, 580)                       '盤の外
+        Check(F.MB.BanDataForSave = Before, "a stone was placed on an occupied point or off the board")
+        '受け付ける範囲の端は 0 と 18 に丸まる
+        Dim Area As Integer = F.MB.KomaBanWidth >> 1
+        Drag(F, MyBox(F), F.MB.BanX - Area, F.MB.BanY - Area)
+        Drag(F, MyBox(F), F.MB.BanX + F.MB.BanWidth + Area, F.MB.BanY + F.MB.BanHeight + Area)
+        Check(At(F, 0, 0) = "0" AndAlso At(F, 18, 18) = "0", "edge drops not mapped to the corners")
+    End Sub
+
+    Private Sub CaptureStones()
+        NewGame(F)
+        '一つの石
+        SetBoard(F, "1,1,1;0,1,0;2,1,0;1,0,0")
+        DropAt(F, MyBox(F), 1, 2)
+        Check(At(F, 1, 1) = "2" AndAlso F.MB.MyGetStorn = 1, "single stone not taken")
+        '二方向から届く一つのグループは一度だけ数える
+        SetBoard(F, "5,5,1;6,5,1;6,6,1;5,4,0;6,4,0;4,5,0;7,5,0;7,6,0;6,7,0")
+        DropAt(F, MyBox(F), 5, 6)
+        Check(At(F, 5, 5) = "2" AndAlso At(F, 6, 5) = "2" AndAlso At(F, 6, 6) = "2", "group not taken")
+        Check(F.MB.MyGetStorn = 4, "group counted wrong: " & F.MB.MyGetStorn)
+        '隅の石（添字 19 は盤の外）
+        SetBoard(F, "18,18,1;17,18,0")
+        DropAt(F, MyBox(F), 18, 17)
+        Check(At(F, 18, 18) = "2" AndAlso F.MB.MyGetStorn = 5, "corner stone not taken")
+        '呼吸点が残れば取らない
+        SetBoard(F, "10,10,1;11,10,1;9,10,0;10,9,0")
+        DropAt(F, MyBox(F), 10, 11)
+        Check(At(F, 10, 10) = "1" AndAlso F.MB.MyGetStorn = 5, "a group with a liberty was taken")
+    End Sub
+
+    Private Sub DragHisStone()
+        NewGame(F)
+        Dim Sent As String = F.MB.SendKomaData
+        SetBoard(F, "1,1,0;0,1,1;2,1,1;1,0,1")
+        DropAt(F, HisBox, 1, 2)
+        Check(At(F, 1, 2) = CStr(F.MB.HisColor), "his stone not placed")
+        Check(At(F, 1, 1) = "2" AndAlso F.MB.HisGetStorn = 1 AndAlso F.MB.MyGetStorn = 0, "his capture not counted")
+        Check(F.MB.SendKomaData = Sent, "his stone was sent")
+        DropAt(F, MyBox(F), 5, 5)
+        Check(At(F, 5, 5) = CStr(F.MB.MyColor), "the next own drag is not MyColor")
+    End Sub
+
+    Private Function Shot(ByVal Ctl As Control) As Bitmap
+        Dim Bmp As New Bitmap(Ctl.ClientSize.Width, Ctl.ClientSize.Height)
+        Using G As Graphics = Graphics.FromImage(Bmp)
+            G.CopyFromScreen(Ctl.PointToScreen(Point.Empty), Point.Empty, Bmp.Size)
+        End Using
+        Return Bmp
+    End Function
+
+    '盤の中ほどの横一列で黒い線を数え、升目・星・枠の色を確かめる
+    Private Sub CheckBoard(ByVal Bmp As Bitmap, ByVal MB As MakeBan)
+        Dim Y As Integer = MB.BanY + MB.KomaBanHeight * 4 + MB.KomaBanHeight \ 2
+        Dim Lines As Integer, Dark As Boolean
+        For X As Integer = MB.BanX - 3 To MB.BanX + MB.BanWidth + 3
+            Dim D As Boolean = Bmp.GetPixel(X, Y).GetBrightness < 0.2
+            If D And Not Dark Then Lines += 1
+            Dark = D
+        Next
+        Check(Lines = 19, "lines counted: " & Lines)
+        Dim Cell As Color = Bmp.GetPixel(MB.BanX + MB.KomaBanWidth \ 2, Y)
+        Check(Cell.ToArgb = MB.BanColor.ToArgb, "cell colour " & Cell.ToString)
+        Check(Bmp.GetPixel(MB.BanX + 3 * MB.KomaBanWidth + 2, MB.BanY + 3 * MB.KomaBanHeight + 2).GetBrightness < 0.2, "no star point")
+    End Sub
+
+    Private Sub CreateBanPaints()
+        NewGame(F)
+        Pump(200)
+        F.MB.CreateBan(19)
+        CheckBoard(Shot(F), F.MB)
+        Using Frm As New Form With {.ClientSize = New Size(620, 600), .StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
+            Dim PB As New PictureBox With {.Dock = DockStyle.Fill}
+            Frm.Controls.Add(PB)
+            Frm.Show()
+            Pump(300)
+            F.MB.CreateBan(PB, 19)
+            CheckBoard(Shot(PB), F.MB)
+        End Using
+        F.Activate()
+    End Sub
+
+End Module
