@@ -13,6 +13,9 @@ Module Tests
         Run("3 取った石を数える", AddressOf CaptureStones)
         Run("4 相手の石場からのドラッグ", AddressOf DragHisStone)
         Run("5 CreateBan が盤を描く", AddressOf CreateBanPaints)
+        Run("6 新規対局で盤と取った石が空になる", AddressOf NewGameClears)
+        Run("7 一手ごとに棋譜を記録する", AddressOf RecordMoves)
+        Run("8 棋譜を再生する", AddressOf ReplayKifu)
         Console.WriteLine(Passed & " passed, " & Failed & " failed")
         Environment.Exit(If(Failed = 0, 0, 1))
     End Sub
@@ -190,6 +193,72 @@ Module Tests
             CheckBoard(Shot(PB), F.MB)
         End Using
         F.Activate()
+    End Sub
+
+    Private ReadOnly Kifu As String = IO.Path.Combine(IO.Path.GetTempPath(), "igo-test-kifu.txt")
+
+    Private Sub NewGameClears()
+        SetBoard(F, "1,1,1;0,1,0;2,1,0;1,0,0")
+        DropAt(F, MyBox(F), 1, 2)
+        F.MB.HisGetStorn = 3
+        Check(F.MB.MyGetStorn > 0, "nothing taken before the new game")
+        NewGame(F)
+        Check(F.MB.BanDataForSave = New String("2"c, 361), "board not empty")
+        Check(F.MB.MyGetStorn = 0 AndAlso F.MB.HisGetStorn = 0, "captures not reset")
+    End Sub
+
+    Private Sub RecordMoves()
+        NewGame(F)
+        IO.File.WriteAllText(Kifu, "an old game" & vbCrLf)
+        F.StartSave(Kifu)
+        DropAt(F, MyBox(F), 3, 3)
+        DropAt(F, HisBox, 15, 15)
+        F.MB.fVSave = False
+        Dim Lines() As String = IO.File.ReadAllLines(Kifu)
+        Check(Lines.Length = 2, "lines: " & Lines.Length)
+        Check(Lines(1) = F.MB.BanDataForSave & ",0,0", "second line is not the board with both counts")
+        Dim First() As String = Split(Lines(0), ",")
+        Check(First(0).Replace("2", "") = "0" AndAlso First(0).Substring(3 * 19 + 3, 1) = "0", "first line is not the first move")
+    End Sub
+
+    Private Sub ReplayKifu()
+        NewGame(F)
+        F.StartSave(Kifu)
+        DropAt(F, MyBox(F), 1, 1)
+        DropAt(F, MyBox(F), 2, 2)
+        F.MB.HisGetStorn = 7
+        DropAt(F, MyBox(F), 3, 3)
+        F.MB.fVSave = False
+        Dim Lines() As String = IO.File.ReadAllLines(Kifu)
+        NewGame(F)
+        F.PlayKifu(Kifu)
+        Pump(200)
+        Dim K As Form2 = IGO.My.MyProject.Forms.Form2
+        Dim Shows = Sub(N As Integer, What As String)
+                        Dim D() As String = Split(Lines(N), ",")
+                        Check(K.Label1.Text = "第  " & (N + 1) & " 手/全 3 手", What & ": label " & K.Label1.Text)
+                        Check(F.MB.BanDataForSave = D(0) AndAlso F.MB.MyGetStorn = D(1) AndAlso F.MB.HisGetStorn = D(2), What & ": board")
+                    End Sub
+        Check(F.hFM2 = K.Handle.ToInt32, "hFM2 not set")
+        Shows(0, "open")
+        Check(Not K.Button1.Enabled AndAlso Not K.Button3.Enabled AndAlso K.Button2.Enabled, "buttons at move 1")
+        K.Button2.PerformClick()
+        Shows(1, "next")
+        K.Button4.PerformClick()
+        Shows(2, "last")
+        Check(Not K.Button2.Enabled AndAlso Not K.Button4.Enabled, "buttons at the last move")
+        K.Button1.PerformClick()
+        Shows(1, "previous")
+        K.Button3.PerformClick()
+        Shows(0, "first")
+        K.TrackBar1.Value = 2
+        GetType(TrackBar).GetMethod("OnScroll", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(K.TrackBar1, New Object() {EventArgs.Empty})
+        Shows(2, "slider")
+        F.PlayKifu(Kifu)                '開いている間は二つ目を開かない
+        Check(IGO.My.MyProject.Forms.Form2 Is K AndAlso K.Label1.Text.StartsWith("第  3 手"), "Form2 opened again")
+        K.Button5.PerformClick()
+        Pump(100)
+        Check(F.hFM2 = 0, "hFM2 not cleared")
     End Sub
 
 End Module
