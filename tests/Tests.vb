@@ -16,6 +16,7 @@ Module Tests
         Run("6 新規対局で盤と取った石が空になる", AddressOf NewGameClears)
         Run("7 一手ごとに棋譜を記録する", AddressOf RecordMoves)
         Run("8 棋譜を再生する", AddressOf ReplayKifu)
+        F.Close()       '閉じずに終わると Mono の終了処理が ToolStripTextBox で落ちる
         Console.WriteLine(Passed & " passed, " & Failed & " failed")
         Environment.Exit(If(Failed = 0, 0, 1))
     End Sub
