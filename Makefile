@@ -8,8 +8,10 @@ all:
 	dotnet build tests/IGOTests.vbproj -nologo -v q -o $(OUT)
 	gcc -shared -fPIC -O2 -Wall -o $(OUT)/libigostub.so stubs/win32stub.c -lX11 -lpthread
 
+# The tests run in a network namespace of their own with only loopback: the waiting copy binds to
+# the host's first address, which there is 127.0.0.1, and no test traffic leaves this machine.
 test: all
-	cd $(OUT) && xvfb-run -a -s "-screen 0 1024x768x24" $(MONO) IGOTests.exe
+	cd $(OUT) && unshare -n sh -c 'ip link set lo up && "$$@"' sh xvfb-run -a -s "-screen 0 1024x768x24" $(MONO) IGOTests.exe
 
 run: all
 	cd $(OUT) && $(MONO) IGO.exe

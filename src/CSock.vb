@@ -397,7 +397,7 @@ err_recv:
         send(MySock, buf(0), Len(SendData) * 2, 0)
 
     End Sub
-    Public Sub RecvStartDataSock(ByVal Sock As Integer, ByVal RecvData As String)
+    Public Sub RecvStartDataSock(ByVal Sock As Integer, ByRef RecvData As String)
 
         Dim recvbuf(RECVSIZE) As Byte, senddata(RECVSIZE) As Byte
         Dim Data As Integer, sbuf As Integer, i As Integer, ret As Integer
@@ -408,7 +408,7 @@ err_recv:
         ret = Recv(Sock, recvbuf(0), RECVSIZE - 1, 0)
 
 
-        For i = 1 To ret * 2 - 1 Step 2
+        For i = 1 To ret - 1 Step 2
 
             Data = recvbuf(i)
             sbuf = recvbuf(i - 1)
@@ -435,7 +435,7 @@ err_recv:
             Return -1
         End If
         ' Rebuilds each character from a byte pair, low byte first, mirroring SendStartData.
-        For i = 1 To ret * 2 - 1 Step 2
+        For i = 1 To ret - 1 Step 2
 
             Data = recvbuf(i)
             sbuf = recvbuf(i - 1)
@@ -485,7 +485,7 @@ err_recv:
         On Error GoTo err_load
         Dim FName2 As String, Data As String
         FName2 = Application.StartupPath & "\" & FNAME
-        FileOpen(1, FNAME, OpenMode.Input)
+        FileOpen(1, FName2, OpenMode.Input)
         Data = LineInput(1)
         FileClose(1)
         AdrFileLoad = Data
@@ -494,7 +494,7 @@ err_load:
     End Function
     Public Sub AdrFileSave(ByVal FNAME As String, ByVal Adr As String)
 
-        FileOpen(1, Application.StartupPath & FNAME, OpenMode.Output)
+        FileOpen(1, Application.StartupPath & "\" & FNAME, OpenMode.Output)
         Print(1, Adr)
         FileClose(1)
 

@@ -33,7 +33,8 @@ Partial Class Form1
         Me.ConnectMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.SendStartMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.CloseMenu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.AdrBox = New System.Windows.Forms.ToolStripTextBox()
+        Me.AdrLabel = New System.Windows.Forms.Label()
+        Me.AdrBox = New System.Windows.Forms.TextBox()
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip()
         Me.StatusLabel = New System.Windows.Forms.ToolStripStatusLabel()
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
@@ -44,7 +45,7 @@ Partial Class Form1
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.GameMenu, Me.NetMenu, Me.AdrBox})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.GameMenu, Me.NetMenu})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(620, 24)
@@ -104,9 +105,18 @@ Partial Class Form1
         '
         'AdrBox
         '
+        Me.AdrBox.Location = New System.Drawing.Point(460, 560)
         Me.AdrBox.Name = "AdrBox"
-        Me.AdrBox.Size = New System.Drawing.Size(150, 20)
-        Me.AdrBox.ToolTipText = "相手のアドレス"
+        Me.AdrBox.Size = New System.Drawing.Size(150, 19)
+        Me.AdrBox.TabIndex = 3
+        '
+        'AdrLabel
+        '
+        Me.AdrLabel.AutoSize = True
+        Me.AdrLabel.Location = New System.Drawing.Point(370, 563)
+        Me.AdrLabel.Name = "AdrLabel"
+        Me.AdrLabel.TabIndex = 2
+        Me.AdrLabel.Text = "相手のアドレス"
         '
         'StatusStrip1
         '
@@ -134,6 +144,8 @@ Partial Class Form1
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(620, 610)
+        Me.Controls.Add(Me.AdrBox)
+        Me.Controls.Add(Me.AdrLabel)
         Me.Controls.Add(Me.StatusStrip1)
         Me.Controls.Add(Me.MenuStrip1)
         Me.MainMenuStrip = Me.MenuStrip1
@@ -158,7 +170,8 @@ Partial Class Form1
     Friend WithEvents ConnectMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SendStartMenu As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CloseMenu As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents AdrBox As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents AdrLabel As System.Windows.Forms.Label
+    Friend WithEvents AdrBox As System.Windows.Forms.TextBox
     Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
     Friend WithEvents StatusLabel As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog

@@ -16,6 +16,16 @@ Module Tests
         Run("6 新規対局で盤と取った石が空になる", AddressOf NewGameClears)
         Run("7 一手ごとに棋譜を記録する", AddressOf RecordMoves)
         Run("8 棋譜を再生する", AddressOf ReplayKifu)
+        Run("9 二つの窓が 127.0.0.1 でつながる", AddressOf ConnectTwoCopies)
+        Run("10 初期配置を送る", AddressOf SendStartPosition)
+        Run("11 一手が相手の盤に届き、返事が戻る", AddressOf MovesTravel)
+        Run("12 接続したアドレスを次の起動で出す", AddressOf AddressRemembered)
+        Run("13 CSock 文字列", AddressOf CSockText)
+        Run("14 CSock 映像フレーム", AddressOf CSockVideo)
+        Run("15 CSock 音声ブロック", AddressOf CSockWave)
+        Run("16 CSock 音声サーバパケット", AddressOf CSockWaveServer)
+        Run("17 CSock アドレスの関数", AddressOf CSockHelpers)
+        If B IsNot Nothing Then B.Close()
         F.Close()       '閉じずに終わると Mono の終了処理が ToolStripTextBox で落ちる
         Console.WriteLine(Passed & " passed, " & Failed & " failed")
         Environment.Exit(If(Failed = 0, 0, 1))
@@ -260,6 +270,192 @@ Module Tests
         K.Button5.PerformClick()
         Pump(100)
         Check(F.hFM2 = 0, "hFM2 not cleared")
+    End Sub
+
+    Private B As Form1      'もう一つの窓（接続する側）
+
+    Private Function FreePort() As Integer
+        Dim L As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        L.Start()
+        FreePort = CType(L.LocalEndpoint, Net.IPEndPoint).Port
+        L.Stop()
+    End Function
+
+    Private Function NewWindow() As Form1
+        NewWindow = New Form1
+        NewWindow.Show()
+        Pump(200)
+    End Function
+
+    Private Sub ConnectTwoCopies()
+        Dim C As Form1 = NewWindow()
+        C.CS.SetClient(FreePort(), "127.0.0.1")       '誰も待っていないポート
+        WaitFor(Function() C.StatusLabel.Text.StartsWith("接続できません (10061)"), "refused connect reported")
+        Check(C.CS.MySock = 0, "refused socket left open")
+        C.Close()
+        IO.File.Delete(IO.Path.Combine(Application.StartupPath, "ADR.TXT"))
+        F.ListenMenu.PerformClick()
+        Check(F.StatusLabel.Text.StartsWith("対局待ち ") AndAlso F.ListenSock(0) <> 0, "not waiting: " & F.StatusLabel.Text)
+        B = NewWindow()
+        B.AdrBox.Text = "127.0.0.1"
+        B.ConnectMenu.PerformClick()
+        WaitFor(Function() F.StatusLabel.Text = "接続 127.0.0.1" AndAlso B.StatusLabel.Text = "接続 127.0.0.1", "both connected")
+        Check(F.CS.MySock <> 0 AndAlso B.CS.MySock <> 0, "sockets not kept")
+    End Sub
+
+    Private Sub SendStartPosition()
+        NewGame(F)
+        NewGame(B)
+        SetBoard(F, "3,4,0;10,2,1")
+        Dim Expected As String = StrReverse(F.MB.BanDataForSave)
+        F.SendStartMenu.PerformClick()
+        WaitFor(Function() B.MB.BanDataForSave = Expected, "start position received")
+        Check(B.MB.MyColor = 1 AndAlso B.MB.HisColor = 0, "colours not taken over")
+    End Sub
+
+    Private Sub MovesTravel()
+        F.StartSave(Kifu)
+        B.MB.MyGetStorn = 2
+        B.MB.HisGetStorn = 1
+        DropAt(B, MyBox(B), 5, 6)
+        Check(B.MB.SendKomaData.StartsWith("SYOUGI_MSG6:"), "first move with MyColor 1 is not MSG6")
+        WaitFor(Function() At(F, 13, 12) = "1", "move received")
+        Check(F.MB.fCross AndAlso F.MB.TurnNo = 1, "cross or turn not set")
+        Check(F.MB.HisGetStorn = 2 AndAlso F.MB.MyGetStorn = 1, "capture counts not carried")
+        DropAt(F, MyBox(F), 0, 0)
+        WaitFor(Function() At(B, 18, 18) = "0", "reply received")
+        Check(B.MB.fCross AndAlso B.MB.TurnNo = 2 AndAlso B.MB.HisGetStorn = 1, "reply's turn or count wrong")
+        Check(At(B, 5, 6) = "1" AndAlso At(B, 15, 14) = "0", "B's board lost stones")
+        F.MB.fVSave = False
+        Check(IO.File.ReadAllLines(Kifu).Length = 2, "record does not hold both sides' moves")
+    End Sub
+
+    Private Sub AddressRemembered()
+        Dim D As Form1 = NewWindow()
+        Check(D.AdrBox.Text = "127.0.0.1", "address offered: " & D.AdrBox.Text)
+        D.Close()
+    End Sub
+
+    '同期ソケットのループバック対
+    Private Sub SockPair(ByRef S1 As Integer, ByRef S2 As Integer)
+        Dim Adr As sockaddr
+        Adr.sin_family = 2
+        Adr.sin_port = htons(FreePort())
+        Adr.sin_addr = inet_addr("127.0.0.1")
+        Adr.sin_zero = ""
+        Dim L As Integer = Socket(2, 1, 0)
+        Check(bind(L, Adr, 16) = 0 AndAlso listen(L, 1) = 0, "listen failed")
+        S1 = Socket(2, 1, 0)
+        Check(connect(S1, Adr, 16) = 0, "connect failed")
+        S2 = accept(L, Adr, 16)
+        closesocket(L)
+    End Sub
+
+    Private Function Bytes(ByVal N As Integer, ByVal Seed As Integer) As Byte()
+        Dim D(N - 1) As Byte
+        For i As Integer = 0 To N - 1
+            D(i) = CByte((i * 7 + Seed) Mod 251)
+        Next
+        Return D
+    End Function
+
+    Private Function Same(ByVal A() As Byte, ByVal AFrom As Integer, ByVal B() As Byte, ByVal N As Integer) As Boolean
+        For i As Integer = 0 To N - 1
+            If A(AFrom + i) <> B(i) Then Return False
+        Next
+        Return True
+    End Function
+
+    Private Sub CSockText()
+        Dim S1, S2 As Integer
+        SockPair(S1, S2)
+        Dim C1 As New CSock, C2 As New CSock, R As String = ""
+        C1.SendStartDataSock(S1, "SYOUGI_MSG5:碁盤:0:END")
+        C2.RecvStartDataSock(S2, R)
+        Check(R = "SYOUGI_MSG5:碁盤:0:END", "Sock form gave " & R.Length & " characters")
+        C1.MySock = S1
+        C2.MySock = S2
+        C1.SendStartData("abc")
+        C2.RecvStartData(R)
+        Check(R = "abc", "MySock form gave " & R.Length & " characters")
+        closesocket(S1)
+        closesocket(S2)
+    End Sub
+
+    Private Sub CSockVideo()
+        Dim S1, S2 As Integer
+        SockPair(S1, S2)
+        Dim C1 As New CSock, C2 As New CSock, Buf(99) As Byte
+        Dim Frame() As Byte = Bytes(12, 1)
+        C1.SendDCTVideoDataSock(S1, Frame, 10, 0)
+        C2.RecvVideoDataSock(S2, Buf)
+        Check(C2.FLG AndAlso Same(Buf, 0, Frame, 10) AndAlso Buf(10) = 255 AndAlso Buf(11) = 255, "Sock form frame")
+        C1.MySock = S1
+        C2.MySock = S2
+        C2.FLG = False
+        Frame = Bytes(22, 5)
+        C1.SendDCTVideoData(Frame, 20, 0)
+        C2.RecvVideoData(Buf)
+        Check(C2.FLG AndAlso Same(Buf, 0, Frame, 20) AndAlso Buf(21) = 255, "MySock form frame")
+        closesocket(S1)
+        closesocket(S2)
+    End Sub
+
+    Private Sub CSockWave()
+        Dim S1, S2 As Integer
+        SockPair(S1, S2)
+        Dim C1 As New CSock, C2 As New CSock, WOut(1499) As Byte
+        Dim Wave() As Byte = Bytes(1500, 3)
+        C1.SendWaveDataSock(S1, Wave)
+        For i As Integer = 1 To 10
+            If Not C2.FWG Then C2.RecvWaveDataSock(S2, WOut)
+        Next
+        Check(C2.FWG AndAlso Same(WOut, 0, Wave, 1500), "Sock form block")
+        C1.MySock = S1
+        C2.MySock = S2
+        C2.FWG = False
+        Wave = Bytes(1500, 9)
+        C1.SendWaveData(Wave)
+        For i As Integer = 1 To 10
+            If Not C2.FWG Then C2.RecvWaveData(WOut)
+        Next
+        Check(C2.FWG AndAlso Same(WOut, 0, Wave, 1500), "MySock form block")
+        closesocket(S1)
+        closesocket(S2)
+    End Sub
+
+    Private Function RecvAll(ByVal S As Integer, ByVal N As Integer) As Byte()
+        Dim Buf(N - 1) As Byte, Got As Integer
+        Do While Got < N
+            Dim R As Integer = Recv(S, Buf(Got), N - Got, 0)
+            Check(R > 0, "recv failed")
+            Got += R
+        Loop
+        Return Buf
+    End Function
+
+    Private Sub CSockWaveServer()
+        Dim S1, S2 As Integer
+        SockPair(S1, S2)
+        Dim C1 As New CSock
+        Dim Wave() As Byte = Bytes(1500, 4)
+        C1.SendWaveServerSock(S1, Wave, 3, 4)
+        Dim P() As Byte = RecvAll(S2, 1502)
+        Check(P(0) = 3 AndAlso P(1) = 4 AndAlso Same(P, 2, Wave, 1500), "Sock form packet")
+        C1.MySock = S1
+        C1.SendWaveServer(Wave, 200, 7)
+        P = RecvAll(S2, 1502)
+        Check(P(0) = 200 AndAlso P(1) = 7 AndAlso Same(P, 2, Wave, 1500), "MySock form packet")
+        closesocket(S1)
+        closesocket(S2)
+    End Sub
+
+    Private Sub CSockHelpers()
+        Dim C As New CSock
+        Check(C.AdToIP(inet_addr("10.1.2.3")) = "10.1.2.3", "AdToIP")
+        Check(C.GetMyLocalIPString(inet_addr("10.1.2.3")) = "10.1.2.3", "GetMyLocalIPString")
+        Check(C.LWORD(10061 * &H10000 + 16) = 16 AndAlso C.HWORD(10061 * &H10000 + 16) = 10061, "LWORD/HWORD of an event")
+        Check(C.LWORD(&HFFFF) = -1 AndAlso C.LWORD(&H7FFF) = 32767, "LWORD sign")
     End Sub
 
 End Module
