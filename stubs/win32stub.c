@@ -110,12 +110,20 @@ static struct async_sock *find(int fd)
     return NULL;
 }
 
+struct post { int hwnd, msg, fd, lparam; };
+
+static void queue(struct post *post, int *npost, const struct async_sock *s, int lparam)
+{
+    post[*npost] = (struct post){ s->hwnd, s->msg, s->fd, lparam };
+    ++*npost;
+}
+
 static void *poll_loop(void *arg)
 {
     for (;;) {
         struct pollfd pfd[MAXSOCK];
-        int idx[MAXSOCK], n = 0, posted = 0;
-        struct { int hwnd, msg, fd, lparam; } post[MAXSOCK * 2];
+        int idx[MAXSOCK], n = 0;
+        struct post post[MAXSOCK];
         int npost = 0;
 
         pthread_mutex_lock(&s_lock);
@@ -146,8 +154,7 @@ static void *poll_loop(void *arg)
             if (s->connecting == 2) {
                 s->connecting = 0;
                 if (s->events & FD_CONNECT)
-                    post[npost].lparam = FD_CONNECT | wsa_error(s->connect_err) << 16, post[npost].fd = s->fd,
-                    post[npost].hwnd = s->hwnd, post[npost++].msg = s->msg;
+                    queue(post, &npost, s, FD_CONNECT | wsa_error(s->connect_err) << 16);
                 continue;
             }
             if (!(re & (POLLIN | POLLRDHUP | POLLHUP | POLLERR)))
@@ -158,8 +165,7 @@ static void *poll_loop(void *arg)
                 getsockopt(s->fd, SOL_SOCKET, SO_ACCEPTCONN, &listening, &len);
                 if (listening) {
                     s->accept_armed = 0;
-                    post[npost].lparam = FD_ACCEPT, post[npost].fd = s->fd,
-                    post[npost].hwnd = s->hwnd, post[npost++].msg = s->msg;
+                    queue(post, &npost, s, FD_ACCEPT);
                     continue;
                 }
             }
@@ -169,20 +175,18 @@ static void *poll_loop(void *arg)
                 int err = got < 0 ? errno : 0;
                 if (got > 0 && (s->events & FD_READ) && s->read_armed) {
                     s->read_armed = 0;
-                    post[npost].lparam = FD_READ, post[npost].fd = s->fd,
-                    post[npost].hwnd = s->hwnd, post[npost++].msg = s->msg;
+                    queue(post, &npost, s, FD_READ);
                 } else if ((got == 0 || err == ECONNRESET) && (s->events & FD_CLOSE) && !s->close_sent) {
                     s->close_sent = 1;
-                    post[npost].lparam = FD_CLOSE | wsa_error(err) << 16, post[npost].fd = s->fd,
-                    post[npost].hwnd = s->hwnd, post[npost++].msg = s->msg;
+                    queue(post, &npost, s, FD_CLOSE | wsa_error(err) << 16);
                 }
             }
         }
         pthread_mutex_unlock(&s_lock);
 
-        for (int k = 0; k < npost; k++, posted++)
+        for (int k = 0; k < npost; k++)
             PostMessageA(post[k].hwnd, post[k].msg, post[k].fd, post[k].lparam);
-        if (ready > 0 && !posted)
+        if (ready > 0 && !npost)
             usleep(10000);          /* nothing new to tell: don't spin on a level that stays set */
     }
     return NULL;
