@@ -49,7 +49,7 @@ Public Class CSock
     Public Function SetListenSock(ByVal PORT() As Integer, ByVal ListenSock() As Integer) As String
         Dim i As Integer, PORTINFO As sockaddr, Ret As Integer, Addr As String
 
-        ' Only the first call opens listeners. Later calls return "" and leave ListenSock
+        ' Only the first successful call opens listeners. Later calls return "" and leave ListenSock
         ' untouched.
         If fServer = True Then
             SetListenSock = ""
@@ -61,7 +61,7 @@ Public Class CSock
         Addr = CStr(Dns.GetHostEntry(SERVER).AddressList(0).ToString)
 
         ' PORT is read up to its first 0 entry, and ListenSock needs at least as many slots. When
-        ' bind or listen fails, sockets already opened for earlier ports stay open.
+        ' bind or listen fails, sockets already opened for earlier ports are closed as well.
         For i = 0 To UBound(PORT)
             If PORT(i) = 0 Then
                 Exit For
@@ -81,6 +81,8 @@ Public Class CSock
                 MsgBox("BINDできません。")
                 closesocket(ListenSock(i))
                 ListenSock(i) = 0
+                CloseListenSock(ListenSock)
+                fServer = False
                 SetListenSock = ""
                 Exit Function
             End If
@@ -89,6 +91,8 @@ Public Class CSock
                 MsgBox("リスン失敗")
                 closesocket(ListenSock(i))
                 ListenSock(i) = 0
+                CloseListenSock(ListenSock)
+                fServer = False
                 SetListenSock = ""
                 Exit Function
             End If
@@ -183,9 +187,11 @@ Public Class CSock
         ' at DataSize and DataSize + 1 are overwritten.
         Dat(DataSize) = 255 : Dat(DataSize + 1) = 255
         SendSize = DataSize + 2
-        ' send may accept fewer bytes than asked, so the loop sends the rest starting at SendByte.
+        ' send may accept fewer bytes than asked, so the loop sends the rest starting at SendByte;
+        ' a send error (-1) ends it.
         Do
             ret = send(Sock, Dat(SendByte), SendSize, 0)
+            If ret = -1 Then Exit Do
             SendByte = SendByte + ret
             SendSize = SendSize - ret
         Loop While SendSize <> 0
@@ -199,6 +205,7 @@ Public Class CSock
         SendSize = DataSize + 2
         Do
             ret = send(MySock, Dat(SendByte), SendSize, 0)
+            If ret = -1 Then Exit Do
             SendByte = SendByte + ret
             SendSize = SendSize - ret
         Loop While SendSize <> 0
@@ -266,6 +273,7 @@ Public Class CSock
 
         Do
             sendlen = send(Sock, STData(SendByte), len, 0)
+            If sendlen = -1 Then Exit Do
             SendByte = SendByte + sendlen
             len = len - sendlen
         Loop While len <> 0
@@ -281,6 +289,7 @@ Public Class CSock
 
         Do
             sendlen = send(MySock, STData(SendByte), len, 0)
+            If sendlen = -1 Then Exit Do
             SendByte = SendByte + sendlen
             len = len - sendlen
         Loop While len <> 0
@@ -491,6 +500,7 @@ err_recv:
         AdrFileLoad = Data
         Exit Function
 err_load:
+        FileClose(1)
     End Function
     Public Sub AdrFileSave(ByVal FNAME As String, ByVal Adr As String)
 
@@ -505,7 +515,8 @@ err_load:
         Dim hostent As HOSTENT
 
         lngAddr = inet_addr(strHostName)
-        If lngAddr = &HFFFF Then
+        ' inet_addr gives INADDR_NONE (-1) for text that is not a dotted address, such as a host name.
+        If lngAddr = -1 Then
             ptrHostent = gethostbyname(strHostName)
             '戻り値が空でなければ、構造体にコピー
             If ptrHostent <> 0 Then
@@ -513,7 +524,7 @@ err_load:
                 CopyMemory(ptrIPAddr, hostent.h_addr_list, 4)
                 CopyMemory(lngAddr, ptrIPAddr, hostent.h_length)
             Else
-                lngAddr = &HFFFF
+                lngAddr = -1
             End If
         End If
         GetHostByNameAlias = lngAddr

@@ -16,12 +16,12 @@ Public Class Form2
     End Sub
 
     Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        LabetSet(T)
         Button1.Enabled = False
         ' MaxT is the move count and the slider stops at the last index: 10 entries give MaxT 10,
         ' Maximum 9.
         MaxT = UBound(KifuArray) + 1
         TrackBar1.Maximum = UBound(KifuArray)
+        LabetSet(T)
 
         Form1.hFM2 = Me.Handle
     End Sub
@@ -67,9 +67,9 @@ Public Class Form2
         Form1.ReMakeBan()
 
         If T = UBound(KifuArray) Then
-            Button1.Enabled = True
+            Button1.Enabled = T > 0
             Button2.Enabled = False
-            Button3.Enabled = True
+            Button3.Enabled = T > 0
             Button4.Enabled = False
         ElseIf T = 0 Then
             Button1.Enabled = False

@@ -108,6 +108,7 @@ Partial Public Class MakeBan
 
         '枠をつける
         G.DrawRectangle(Pn, BanX, BanY, BanWidth, BanHeight)
+        G.Dispose() : Pn.Dispose() : Bs.Dispose()
 
         LoadSideGoIshi()
 
@@ -139,6 +140,7 @@ Partial Public Class MakeBan
 
         '枠をつける
         G.DrawRectangle(Pn, BanX, BanY, BanWidth, BanHeight)
+        G.Dispose() : Pn.Dispose() : Bs.Dispose()
 
         LoadSideGoIshi()
 
@@ -186,7 +188,7 @@ Partial Public Class MakeBan
 
         WIN32API.Rectangle(TargetDC, BanX, BanY, BanX + BanWidth, BanY + BanHeight)  '四角形を描く
         PenColor = WIN32API.CreatePen(0, 1, 0)      'ペンを指定
-        WIN32API.SelectObject(TargetDC, PenColor)        'デバイスコンテキストにペンオブジェクトを選択
+        WIN32API.DeleteObject(WIN32API.SelectObject(TargetDC, PenColor))  'デバイスコンテキストにペンオブジェクトを選択し、外れた太いペンを解放
 
         '碁盤外枠内ライン作成
         For i = 1 To 17
@@ -309,14 +311,15 @@ Partial Public Class MakeBan
     Private Sub LoadSideGoIshi()    'サイドにコマをつける（bitmap)
 
         Dim i As Integer
-        Dim hBit As Integer
+        Dim hBit As Integer, hOld As Integer
 
         For i = 0 To KomaNum - 1
             ' Flag 16 loads from a file. KomaName(i) with .bmp added is a path relative to the
             ' current directory.
             hBit = WIN32API.LoadImage(0, KomaName(i) & ".bmp", 0, 0, 0, 16)
-            WIN32API.SelectObject(hMemhDC(4), hBit)
+            hOld = WIN32API.SelectObject(hMemhDC(4), hBit)
             WIN32API.BitBlt(hMemhDC(3), (i + 1) * KomaWidth, 0, KomaWidth, KomaHeight, hMemhDC(4), 0, 0, SRCCOPY)
+            WIN32API.SelectObject(hMemhDC(4), hOld)
             WIN32API.DeleteObject(hBit)
         Next
 
@@ -353,7 +356,7 @@ Partial Public Class MakeBan
 
         ACF = (LRMouse >> &H15)
         If ACF = 0 Then
-            If X >= DragEaria.Left And X <= DragEaria.Width And Y >= DragEaria.Top And Y <= DragEaria.Height Then
+            If X >= DragEaria.Left And X <= DragEaria.Right And Y >= DragEaria.Top And Y <= DragEaria.Bottom Then
                 W = True
             End If
         End If
@@ -745,7 +748,7 @@ L0:     fNoSound = True
     Public Sub SoundOut(ByVal Num As Integer)
         Dim St As String
 
-        St = ""
+        St = Space(256)
         If fNoSound Then Exit Sub
         Select Case Num
             Case 0

@@ -270,6 +270,14 @@ Module Tests
         K.Button5.PerformClick()
         Pump(100)
         Check(F.hFM2 = 0, "hFM2 not cleared")
+        F.StartSave(Kifu)               '一手だけの棋譜
+        DropAt(F, MyBox(F), 4, 4)
+        F.MB.fVSave = False
+        F.PlayKifu(Kifu)
+        K = IGO.My.MyProject.Forms.Form2
+        Check(Not (K.Button1.Enabled Or K.Button2.Enabled Or K.Button3.Enabled Or K.Button4.Enabled), "buttons on a one-move record")
+        K.Close()
+        Pump(100)
     End Sub
 
     Private B As Form1      'もう一つの窓（接続する側）
@@ -289,7 +297,7 @@ Module Tests
 
     Private Sub ConnectTwoCopies()
         Dim C As Form1 = NewWindow()
-        C.CS.SetClient(FreePort(), "127.0.0.1")       '誰も待っていないポート
+        C.CS.SetClient(FreePort(), "localhost")       '名前で、誰も待っていないポートへ
         WaitFor(Function() C.StatusLabel.Text.StartsWith("接続できません (10061)"), "refused connect reported")
         Check(C.CS.MySock = 0, "refused socket left open")
         C.Close()
@@ -331,7 +339,10 @@ Module Tests
     End Sub
 
     Private Sub AddressRemembered()
+        Dim Cwd As String = CurDir()
+        ChDir(IO.Path.GetTempPath())        '起動したフォルダの外から始める
         Dim D As Form1 = NewWindow()
+        ChDir(Cwd)
         Check(D.AdrBox.Text = "127.0.0.1", "address offered: " & D.AdrBox.Text)
         D.Close()
     End Sub
@@ -397,6 +408,11 @@ Module Tests
         C1.SendDCTVideoData(Frame, 20, 0)
         C2.RecvVideoData(Buf)
         Check(C2.FLG AndAlso Same(Buf, 0, Frame, 20) AndAlso Buf(21) = 255, "MySock form frame")
+        Dim U As Integer = Socket(2, 1, 0)      'つながっていないソケット: send の -1 で送るのをやめる
+        C1.SendDCTVideoDataSock(U, Frame, 20, 0)
+        C1.MySock = U
+        C1.SendDCTVideoData(Frame, 20, 0)
+        closesocket(U)
         closesocket(S1)
         closesocket(S2)
     End Sub
@@ -420,6 +436,11 @@ Module Tests
             If Not C2.FWG Then C2.RecvWaveData(WOut)
         Next
         Check(C2.FWG AndAlso Same(WOut, 0, Wave, 1500), "MySock form block")
+        Dim U As Integer = Socket(2, 1, 0)      'つながっていないソケット
+        C1.SendWaveDataSock(U, Wave)
+        C1.MySock = U
+        C1.SendWaveData(Wave)
+        closesocket(U)
         closesocket(S1)
         closesocket(S2)
     End Sub
