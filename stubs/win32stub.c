@@ -87,7 +87,7 @@ struct async_sock {
 static struct async_sock socks[MAXSOCK];
 static pthread_mutex_t s_lock = PTHREAD_MUTEX_INITIALIZER;
 static pthread_t poller;
-static int poller_started;
+static int poller_started, poller_stop, wsa_users;
 
 static int wsa_error(int err)
 {
@@ -127,6 +127,10 @@ static void *poll_loop(void *arg)
         int npost = 0;
 
         pthread_mutex_lock(&s_lock);
+        if (poller_stop) {
+            pthread_mutex_unlock(&s_lock);
+            return NULL;
+        }
         for (int i = 0; i < MAXSOCK; i++) {
             if (!socks[i].events)
                 continue;
@@ -195,10 +199,25 @@ static void *poll_loop(void *arg)
 int WSAStartup(int version, short *data)
 {
     data[0] = data[1] = (short)version;
+    pthread_mutex_lock(&s_lock);
+    wsa_users++;
+    pthread_mutex_unlock(&s_lock);
     return 0;
 }
 
-int WSACleanup(void) { return 0; }
+/* The last WSACleanup stops the event thread, so no thread runs in this library at exit. */
+int WSACleanup(void)
+{
+    int stop;
+    pthread_mutex_lock(&s_lock);
+    stop = wsa_users > 0 && --wsa_users == 0 && poller_started;
+    if (stop)
+        poller_stop = 1, poller_started = 0;
+    pthread_mutex_unlock(&s_lock);
+    if (stop)
+        pthread_join(poller, NULL);
+    return 0;
+}
 
 int WSAAsyncSelect(int fd, int hwnd, int msg, int events)
 {
@@ -217,8 +236,10 @@ int WSAAsyncSelect(int fd, int hwnd, int msg, int events)
     s->read_armed = s->accept_armed = 1;
     s->connecting = connecting, s->connect_err = err;
     fcntl(fd, F_SETFL, fcntl(fd, F_GETFL) | O_NONBLOCK);
-    if (!poller_started)
+    if (!poller_started) {
+        poller_stop = 0;
         poller_started = !pthread_create(&poller, NULL, poll_loop, NULL);
+    }
     pthread_mutex_unlock(&s_lock);
     return 0;
 }
