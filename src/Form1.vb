@@ -37,24 +37,24 @@ Public Class Form1
     Private Sub Form1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         If Not fDrag Then Exit Sub
         fDrag = False
-        If MB.ENdDrag(e.Button, e.X, e.Y) Then
-            MB.SetStorn(e.X, e.Y)
+        If MB.EndDrag(e.Button, e.X, e.Y) Then
+            MB.SetStone(e.X, e.Y)
         Else
             MB.Reban()      '浮いた石を消す
         End If
     End Sub
 
-    'Form2 の棋譜（DT: 0=盤, 1=MyGetStorn, 2=HisGetStorn）を盤に表示
+    'Form2 の棋譜（DT: 0=盤, 1=MyGetStone, 2=HisGetStone）を盤に表示
     Public Sub ReMakeBan()
         MB.KomaData = Form2.DT(0)
-        MB.MyGetStorn = Form2.DT(1)
-        MB.HisGetStorn = Form2.DT(2)
+        MB.MyGetStone = Form2.DT(1)
+        MB.HisGetStone = Form2.DT(2)
         MB.BanSetting()
     End Sub
 
     Private Sub NewGameMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewGameMenu.Click
-        MB.MyGetStorn = 0
-        MB.HisGetStorn = 0
+        MB.MyGetStone = 0
+        MB.HisGetStone = 0
         MB.NewBanSetting()
     End Sub
 
@@ -150,13 +150,13 @@ Public Class Form1
             Case "SYOUGI_MSG2", "SYOUGI_MSG6"
                 MB.KomaData = D(1)
                 MB.TurnNo = D(2)
-                MB.HisGetStorn = D(3)
-                If D(0) = "SYOUGI_MSG6" Then MB.MyGetStorn = D(4)
+                MB.HisGetStone = D(3)
+                If D(0) = "SYOUGI_MSG6" Then MB.MyGetStone = D(4)
                 MB.BanSetting()
                 MB.SoundOut(1)
                 MB.FlashTitle(0, 3)
                 If MB.fVSave Then
-                    MB.SaveKomadata(MB.BanDataForSave & "," & MB.MyGetStorn & "," & MB.HisGetStorn)
+                    MB.SaveKomadata(MB.BanDataForSave & "," & MB.MyGetStone & "," & MB.HisGetStone)
                 End If
             Case "SYOUGI_MSG5"
                 MB.KomaData = D(1)

@@ -21,11 +21,11 @@ Public Class Form2
         ' Maximum 9.
         MaxT = UBound(KifuArray) + 1
         TrackBar1.Maximum = UBound(KifuArray)
-        LabetSet(T)
+        LabelSet(T)
 
         Form1.hFM2 = Me.Handle
     End Sub
-    Private Sub LabetSet(ByVal Num As Integer)
+    Private Sub LabelSet(ByVal Num As Integer)
         ' Num is zero-based, and Trim drops the leading space Str adds, so T = 0 of 10 reads "第  1
         ' 手/全 10 手".
         Label1.Text = "第  " & Trim(Str(Num + 1)) & " 手/全 " & MaxT & " 手"
@@ -62,7 +62,7 @@ Public Class Form2
         ' Value outside 0..Maximum throws, so Num must stay within KifuArray; the disabled end
         ' buttons keep T±1 in range.
         TrackBar1.Value = T
-        LabetSet(T)
+        LabelSet(T)
         DT = Split(KifuArray(T), ",")
         Form1.ReMakeBan()
 

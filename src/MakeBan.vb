@@ -54,12 +54,12 @@ Partial Public Class MakeBan
     Private Const BanCenter As Integer = 250
     Private MyIshiba As Size        '自分の石場
     Private HisIshiba As Size       '相手の石場
-    Private DragEaria As Rectangle  'ドラッグエリア
+    Private DragArea As Rectangle  'ドラッグエリア
     Private HisDragFlag As Boolean  '相手のコマドラッグフラグ
     Private F As Boolean
     Private fNoSound As Boolean
-    Public MyGetStorn As Integer    '自分の取った石数
-    Public HisGetStorn As Integer   '相手の取った石数
+    Public MyGetStone As Integer    '自分の取った石数
+    Public HisGetStone As Integer   '相手の取った石数
     Private GetS As Integer
 
     Public Sub hDCInitialize(ByVal FRM As Form)
@@ -304,8 +304,8 @@ Partial Public Class MakeBan
 
     Private Sub SetMochikoma()
         ' Str gives a leading space for non-negative numbers, and Len counts it.
-        WIN32API.TextOut(hMemhDC(0), MyIshiba.Width, MyIshiba.Height + BanCenter + KomaBanHeight, Str(MyGetStorn), Len(Str(MyGetStorn)))
-        WIN32API.TextOut(hMemhDC(0), HisIshiba.Width, MyIshiba.Height + BanCenter + KomaBanHeight, Str(HisGetStorn), Len(Str(HisGetStorn)))
+        WIN32API.TextOut(hMemhDC(0), MyIshiba.Width, MyIshiba.Height + BanCenter + KomaBanHeight, Str(MyGetStone), Len(Str(MyGetStone)))
+        WIN32API.TextOut(hMemhDC(0), HisIshiba.Width, MyIshiba.Height + BanCenter + KomaBanHeight, Str(HisGetStone), Len(Str(HisGetStone)))
     End Sub
 
     Private Sub LoadSideGoIshi()    'サイドにコマをつける（bitmap)
@@ -339,7 +339,7 @@ Partial Public Class MakeBan
             End If
             If X >= 10 And X <= 42 And Y >= 543 And Y <= 575 Then       'Hisコマハンドリング
                 W = True
-                ' HisDragFlag sends MouseDrag and SetStorn to HisColor until the drop.
+                ' HisDragFlag sends MouseDrag and SetStone to HisColor until the drop.
                 HisDragFlag = True
             End If
         End If
@@ -349,14 +349,14 @@ Partial Public Class MakeBan
 
     End Function
 
-    Public Function ENdDrag(ByVal LRMouse As Integer, ByVal X As Integer, ByVal Y As Integer) As Integer
+    Public Function EndDrag(ByVal LRMouse As Integer, ByVal X As Integer, ByVal Y As Integer) As Integer
 
         Dim ACF As Integer
         Dim W As Boolean
 
         ACF = (LRMouse >> &H15)
         If ACF = 0 Then
-            If X >= DragEaria.Left And X <= DragEaria.Right And Y >= DragEaria.Top And Y <= DragEaria.Bottom Then
+            If X >= DragArea.Left And X <= DragArea.Right And Y >= DragArea.Top And Y <= DragArea.Bottom Then
                 W = True
             End If
         End If
@@ -404,18 +404,18 @@ Partial Public Class MakeBan
         ACF = (LRMouse >> &H15)     'LRを分離
         If HisDragFlag Then         '相手のコマのドラッグ
             If ACF = 0 Then
-                Dragkoma(X, Y, HisColor)
+                DragKoma(X, Y, HisColor)
             End If
         Else
             If ACF = 0 Then         '自分のコマのドラッグ（左ボタン）
-                Dragkoma(X, Y, MyColor)
+                DragKoma(X, Y, MyColor)
             End If
         End If
 
     End Sub
 
     'DragGoIshi
-    Private Sub Dragkoma(ByVal X As Integer, ByVal Y As Integer, ByVal MyOrHis As Integer)
+    Private Sub DragKoma(ByVal X As Integer, ByVal Y As Integer, ByVal MyOrHis As Integer)
         Dim C As UInt32
 
         ' Each move starts again from the board in hMemhDC(0), which wipes the stone drawn at the
@@ -435,7 +435,7 @@ Partial Public Class MakeBan
 
     End Sub
 
-    Public Sub SetStorn(ByVal X As Integer, ByVal Y As Integer)
+    Public Sub SetStone(ByVal X As Integer, ByVal Y As Integer)
 
         Dim XY As WIN32API.POINTAPI
 
@@ -446,8 +446,8 @@ Partial Public Class MakeBan
                 PutKoma(XY, HisColor)
                 SoundOut(0)
                 If SenseBan(XY, HisColor) Then        'アタリ検査
-                    SetBanStorn()
-                    HisGetStorn += GetS
+                    SetBanStone()
+                    HisGetStone += GetS
                 End If
             End If
             HisDragFlag = False
@@ -456,8 +456,8 @@ Partial Public Class MakeBan
                 PutKoma(XY, MyColor)
                 SoundOut(0)
                 If SenseBan(XY, MyColor) Then        'アタリ検査
-                    SetBanStorn()
-                    MyGetStorn += GetS
+                    SetBanStone()
+                    MyGetStone += GetS
                 End If
                 MakeKomaDataRev(XY)
                 ' SendKomaData is complete before message 2065 is posted, and the form's handler
@@ -469,7 +469,7 @@ Partial Public Class MakeBan
         Reban()
         If fVSave Then
             ' Each saved line is the 361-character board followed by both capture counts.
-            SaveKomadata(BanDataForSave & "," & MyGetStorn & "," & HisGetStorn)
+            SaveKomadata(BanDataForSave & "," & MyGetStone & "," & HisGetStone)
         End If
         If GetS > 0 Then
             BanForm.Refresh()
@@ -521,7 +521,7 @@ Partial Public Class MakeBan
         BanRefresh()
     End Sub
 
-    Public Sub SetGoishi(ByVal NUm As Integer)
+    Public Sub SetGoishi(ByVal Num As Integer)
 
         MakeBanData()
         F = False
@@ -532,8 +532,8 @@ Partial Public Class MakeBan
 
     Public Sub StartBanSetting()
         MakeBanData()
-        StartBanStorn()
-        ' hMemhDC(2) now holds the starting stones as well, so later SetBanStorn redraws begin
+        StartBanStone()
+        ' hMemhDC(2) now holds the starting stones as well, so later SetBanStone redraws begin
         ' from this position.
         WIN32API.BitBlt(hMemhDC(1), 0, 0, FWidth, FHeight, hMemhDC(0), 0, 0, SRCCOPY) 'Refresh用
         WIN32API.BitBlt(hMemhDC(2), 0, 0, FWidth, FHeight, hMemhDC(0), 0, 0, SRCCOPY) 'Refresh用
@@ -547,7 +547,7 @@ Partial Public Class MakeBan
 
     Public Sub BanSetting()
         MakeBanData()
-        SetBanStorn()
+        SetBanStone()
         BanForm.Refresh()           'バックグラウンドをUpdateする
         If fCross Then
             DrawCross(hDC, NewSet.X, NewSet.Y)
@@ -607,7 +607,7 @@ Partial Public Class MakeBan
 
         ' Builds the board turned 180 degrees by reading rows and columns from 18 down to 0, so
         ' the opponent sees it from their own side. The point just played is sent as 9;
-        ' SetBanStorn on the receiving side turns it into HisColor and marks it with the cross.
+        ' SetBanStone on the receiving side turns it into HisColor and marks it with the cross.
         Dim PKD As String
         Dim X As Integer
         Dim Y As Integer
@@ -624,12 +624,12 @@ Partial Public Class MakeBan
         ' TurnNo goes up before it is written into the message.
         TurnNo += 1
         If TurnNo = 1 And MyColor = 1 Then
-            ' Only the first move played with MyColor 1 uses MSG6, which also carries HisGetStorn.
+            ' Only the first move played with MyColor 1 uses MSG6, which also carries HisGetStone.
             ' The usual form for turn 3 with 2 stones taken is SYOUGI_MSG2:<361 points>:3:2:END.
             ' Trim drops the leading space that Str puts before positive numbers.
-            SendKomaData = "SYOUGI_MSG6:" & SendKomaData & ":" & Trim(Str(TurnNo)) & ":" & Trim(Str(MyGetStorn)) & ":" & Trim(Str(HisGetStorn)) & ":END"
+            SendKomaData = "SYOUGI_MSG6:" & SendKomaData & ":" & Trim(Str(TurnNo)) & ":" & Trim(Str(MyGetStone)) & ":" & Trim(Str(HisGetStone)) & ":END"
         Else
-            SendKomaData = "SYOUGI_MSG2:" & SendKomaData & ":" & Trim(Str(TurnNo)) & ":" & Trim(Str(MyGetStorn)) & ":END"
+            SendKomaData = "SYOUGI_MSG2:" & SendKomaData & ":" & Trim(Str(TurnNo)) & ":" & Trim(Str(MyGetStone)) & ":END"
         End If
     End Sub
 
@@ -652,7 +652,7 @@ Partial Public Class MakeBan
 
     End Function
 
-    Public Sub SetBanStorn() 'GoIshi配置
+    Public Sub SetBanStone() 'GoIshi配置
         Dim i As Integer
         Dim j As Integer
         Dim XY As WIN32API.POINTAPI
@@ -681,7 +681,7 @@ Partial Public Class MakeBan
         Reban()
     End Sub
 
-    Public Sub StartBanStorn()
+    Public Sub StartBanStone()
 
         Dim i As Integer
         Dim j As Integer
@@ -735,11 +735,11 @@ Partial Public Class MakeBan
         WIN32API.mciSendString("Open Go.wav alias koma", "", 0, 0)
         WIN32API.mciSendString("Open RECV.wav alias recv", "", 0, 0)
         Exit Sub
-' After an error, SoundOut and SoundCloas do nothing.
+' After an error, SoundOut and SoundClose do nothing.
 L0:     fNoSound = True
     End Sub
 
-    Private Sub SoundCloas()
+    Private Sub SoundClose()
         If fNoSound = False Then
             WIN32API.mciSendString("close all", "", 0, 0)
         End If
@@ -762,26 +762,26 @@ L0:     fNoSound = True
     End Sub
 
     'アタリ＆イシの検査＆取る
-    Private Function SenseBan(ByVal XY As WIN32API.POINTAPI, ByVal MyStorn As String) As Boolean
+    Private Function SenseBan(ByVal XY As WIN32API.POINTAPI, ByVal MyStone As String) As Boolean
 
-        ' MyStorn arrives as 0 or 1 converted to text. Each opponent group touching XY is walked
+        ' MyStone arrives as 0 or 1 converted to text. Each opponent group touching XY is walked
         ' on its own, with Ban1 cleared between directions. Groups without a liberty are merged
         ' into Ban2 with Or, so a group reached from two sides is counted once. GetS stays 0 when
         ' nothing is taken.
         Dim i As Integer
         Dim Chk As Integer
         Dim TKo As Boolean
-        Dim ChkStorn As String
+        Dim ChkStone As String
         Dim Chk1 As String
 
         GetS = 0
         BanClear(2)
-        If MyStorn = "0" Then
-            ChkStorn = "1"
+        If MyStone = "0" Then
+            ChkStone = "1"
         Else
-            ChkStorn = "0"
+            ChkStone = "0"
         End If
-        Chk1 = RoundCheck(XY, ChkStorn)
+        Chk1 = RoundCheck(XY, ChkStone)
 
         If Chk1 = "" Then
             Return False
@@ -790,14 +790,14 @@ L0:     fNoSound = True
         '隣接していたら
         For i = 1 To Len(Chk1)
             Chk = Val(Mid(Chk1, i, 1))
-            If SenseRound(XY, Chk, ChkStorn) Then
+            If SenseRound(XY, Chk, ChkStone) Then
                 BanBlend()      '開放検査データブレンド
                 TKo = True
             End If
             BanClear(1)
         Next
         If TKo Then
-            GetS = GetStorn()
+            GetS = GetStone()
             Return True
         Else
             Return False
@@ -806,14 +806,14 @@ L0:     fNoSound = True
     End Function
 
     'イシ検査
-    Private Function GetStorn() As Integer
+    Private Function GetStone() As Integer
         ' This local GetS shadows the field; SenseBan stores the result in the field.
         Dim GetS As Integer
 
         For j As Integer = 0 To 18
             For i As Integer = 0 To 18
                 ' Taken stones become empty points in Ban only; the picture follows when
-                ' SetBanStorn redraws from Ban.
+                ' SetBanStone redraws from Ban.
                 If Ban2(i, j) = 1 Then
                     Ban(i, j) = "2"
                     GetS += 1
@@ -834,11 +834,11 @@ L0:     fNoSound = True
     End Sub
 
     ''' <summary>
-    ''' Walks depth-first over the HisStorn stones joined to the neighbour in direction Chk, marking
+    ''' Walks depth-first over the HisStone stones joined to the neighbour in direction Chk, marking
     ''' each one in Ban1 and keeping the path in SS. Returns True only when no unvisited stone is
     ''' left and no empty point was met, so the Ban1 marks are the stones to take.
     ''' </summary>
-    Private Function SenseRound(ByVal XY As WIN32API.POINTAPI, ByVal Chk As Integer, ByVal HisStorn As String) As Boolean
+    Private Function SenseRound(ByVal XY As WIN32API.POINTAPI, ByVal Chk As Integer, ByVal HisStone As String) As Boolean
 
         Dim X As Integer
         Dim Y As Integer
@@ -863,7 +863,7 @@ L0:     fNoSound = True
         '探索アルゴリズム
         RCN = 0
         Do
-            RC = URDL(X, Y, HisStorn)
+            RC = URDL(X, Y, HisStone)
             If RC = "QUIT" Then Exit Do         '１ついけば終り
             ' Directions are tried up, right, down, left. A point already marked in Ban1 is never
             ' entered again, which keeps the walk finite.
@@ -885,7 +885,7 @@ L0:     fNoSound = True
                     If RCN < 0 Then GoTo L0
                     X = SS(RCN).X
                     Y = SS(RCN).Y
-                    RC = BackBan(X, Y, HisStorn)
+                    RC = BackBan(X, Y, HisStone)
                 Loop While RC = ""
                 ' Skips the push, because the point backed onto is already on the path.
                 Continue Do
@@ -908,14 +908,14 @@ L0:         If X1 = X And Y1 = Y Then
     ''' Returns the code of the first neighbour in RC not yet marked in Ban1, or an empty string
     ''' when every neighbour of this point has been visited.
     ''' </summary>
-    Private Function BackBan(ByVal X1 As Integer, ByVal Y1 As Integer, ByVal HisStorn As String) As String
+    Private Function BackBan(ByVal X1 As Integer, ByVal Y1 As Integer, ByVal HisStone As String) As String
         Dim RC As String
         Dim i As Integer
         Dim X As Integer
         Dim Y As Integer
 
         BackBan = ""
-        RC = URDL(X1, Y1, HisStorn)
+        RC = URDL(X1, Y1, HisStone)
         For i = 1 To Len(RC)
             X = 0 : Y = 0
             Select Case Mid(RC, i, 1)
@@ -930,7 +930,7 @@ L0:         If X1 = X And Y1 = Y Then
     End Function
 
     '碁盤検査
-    Private Function URDL(ByVal XX As Integer, ByVal YY As Integer, ByVal HisStorn As String)
+    Private Function URDL(ByVal XX As Integer, ByVal YY As Integer, ByVal HisStone As String)
         Dim X As Integer
         Dim Y As Integer
         Dim i As Integer
@@ -950,7 +950,7 @@ L0:         If X1 = X And Y1 = Y Then
             Dim K As Integer = W1.Y + X
             '境界決め
             If J >= 0 And K >= 0 And (X Or Y) <> 0 Then
-                If Ban(J, K) = HisStorn Then
+                If Ban(J, K) = HisStone Then
                     RC &= Trim(Str(Y + 2 + (X + 1) * 3))
                 ElseIf Ban(J, K) = "2" Then
                     ' An empty neighbour means the group has a liberty. QUIT replaces any codes
@@ -963,7 +963,7 @@ L0:         If X1 = X And Y1 = Y Then
         Return RC
     End Function
 
-    Private Function RoundCheck(ByVal XY As WIN32API.POINTAPI, ByVal HisStorn As String) As String
+    Private Function RoundCheck(ByVal XY As WIN32API.POINTAPI, ByVal HisStone As String) As String
         Dim X As Integer
         Dim Y As Integer
         Dim i As Integer
@@ -978,7 +978,7 @@ L0:         If X1 = X And Y1 = Y Then
             Dim K As Integer = XY.Y + X
             '境界決め
             If J >= 0 And K >= 0 And (X Or Y) <> 0 Then
-                If Ban(J, K) = HisStorn Then
+                If Ban(J, K) = HisStone Then
                     RC &= Trim(Str(Y + 2 + (X + 1) * 3))
                 End If
             End If

@@ -28,13 +28,13 @@ Partial Public Class MakeBan
         BanHeight = KomaBanHeight * 18
         MyIshiba = New Size(570, BanY)
         HisIshiba = New Size(10, 543)
-        ' 盤の外側半マスまで受けて 0～18 に丸める（ENdDrag）
-        DragEaria = New Rectangle(BanX - (KomaBanWidth >> 1), BanY - (KomaBanHeight >> 1),
+        ' 盤の外側半マスまで受けて 0～18 に丸める（EndDrag）
+        DragArea = New Rectangle(BanX - (KomaBanWidth >> 1), BanY - (KomaBanHeight >> 1),
                                   BanWidth + (KomaBanWidth >> 1) * 2, BanHeight + (KomaBanHeight >> 1) * 2)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        SoundCloas()
+        SoundClose()
     End Sub
 
 End Class

@@ -139,20 +139,20 @@ Module Tests
         '一つの石
         SetBoard(F, "1,1,1;0,1,0;2,1,0;1,0,0")
         DropAt(F, MyBox(F), 1, 2)
-        Check(At(F, 1, 1) = "2" AndAlso F.MB.MyGetStorn = 1, "single stone not taken")
+        Check(At(F, 1, 1) = "2" AndAlso F.MB.MyGetStone = 1, "single stone not taken")
         '二方向から届く一つのグループは一度だけ数える
         SetBoard(F, "5,5,1;6,5,1;6,6,1;5,4,0;6,4,0;4,5,0;7,5,0;7,6,0;6,7,0")
         DropAt(F, MyBox(F), 5, 6)
         Check(At(F, 5, 5) = "2" AndAlso At(F, 6, 5) = "2" AndAlso At(F, 6, 6) = "2", "group not taken")
-        Check(F.MB.MyGetStorn = 4, "group counted wrong: " & F.MB.MyGetStorn)
+        Check(F.MB.MyGetStone = 4, "group counted wrong: " & F.MB.MyGetStone)
         '隅の石（添字 19 は盤の外）
         SetBoard(F, "18,18,1;17,18,0")
         DropAt(F, MyBox(F), 18, 17)
-        Check(At(F, 18, 18) = "2" AndAlso F.MB.MyGetStorn = 5, "corner stone not taken")
+        Check(At(F, 18, 18) = "2" AndAlso F.MB.MyGetStone = 5, "corner stone not taken")
         '呼吸点が残れば取らない
         SetBoard(F, "10,10,1;11,10,1;9,10,0;10,9,0")
         DropAt(F, MyBox(F), 10, 11)
-        Check(At(F, 10, 10) = "1" AndAlso F.MB.MyGetStorn = 5, "a group with a liberty was taken")
+        Check(At(F, 10, 10) = "1" AndAlso F.MB.MyGetStone = 5, "a group with a liberty was taken")
     End Sub
 
     Private Sub DragHisStone()
@@ -161,7 +161,7 @@ Module Tests
         SetBoard(F, "1,1,0;0,1,1;2,1,1;1,0,1")
         DropAt(F, HisBox, 1, 2)
         Check(At(F, 1, 2) = CStr(F.MB.HisColor), "his stone not placed")
-        Check(At(F, 1, 1) = "2" AndAlso F.MB.HisGetStorn = 1 AndAlso F.MB.MyGetStorn = 0, "his capture not counted")
+        Check(At(F, 1, 1) = "2" AndAlso F.MB.HisGetStone = 1 AndAlso F.MB.MyGetStone = 0, "his capture not counted")
         Check(F.MB.SendKomaData = Sent, "his stone was sent")
         DropAt(F, MyBox(F), 5, 5)
         Check(At(F, 5, 5) = CStr(F.MB.MyColor), "the next own drag is not MyColor")
@@ -211,11 +211,11 @@ Module Tests
     Private Sub NewGameClears()
         SetBoard(F, "1,1,1;0,1,0;2,1,0;1,0,0")
         DropAt(F, MyBox(F), 1, 2)
-        F.MB.HisGetStorn = 3
-        Check(F.MB.MyGetStorn > 0, "nothing taken before the new game")
+        F.MB.HisGetStone = 3
+        Check(F.MB.MyGetStone > 0, "nothing taken before the new game")
         NewGame(F)
         Check(F.MB.BanDataForSave = New String("2"c, 361), "board not empty")
-        Check(F.MB.MyGetStorn = 0 AndAlso F.MB.HisGetStorn = 0, "captures not reset")
+        Check(F.MB.MyGetStone = 0 AndAlso F.MB.HisGetStone = 0, "captures not reset")
     End Sub
 
     Private Sub RecordMoves()
@@ -237,7 +237,7 @@ Module Tests
         F.StartSave(Kifu)
         DropAt(F, MyBox(F), 1, 1)
         DropAt(F, MyBox(F), 2, 2)
-        F.MB.HisGetStorn = 7
+        F.MB.HisGetStone = 7
         DropAt(F, MyBox(F), 3, 3)
         F.MB.fVSave = False
         Dim Lines() As String = IO.File.ReadAllLines(Kifu)
@@ -248,7 +248,7 @@ Module Tests
         Dim Shows = Sub(N As Integer, What As String)
                         Dim D() As String = Split(Lines(N), ",")
                         Check(K.Label1.Text = "第  " & (N + 1) & " 手/全 3 手", What & ": label " & K.Label1.Text)
-                        Check(F.MB.BanDataForSave = D(0) AndAlso F.MB.MyGetStorn = D(1) AndAlso F.MB.HisGetStorn = D(2), What & ": board")
+                        Check(F.MB.BanDataForSave = D(0) AndAlso F.MB.MyGetStone = D(1) AndAlso F.MB.HisGetStone = D(2), What & ": board")
                     End Sub
         Check(F.hFM2 = K.Handle.ToInt32, "hFM2 not set")
         Shows(0, "open")
@@ -323,16 +323,16 @@ Module Tests
 
     Private Sub MovesTravel()
         F.StartSave(Kifu)
-        B.MB.MyGetStorn = 2
-        B.MB.HisGetStorn = 1
+        B.MB.MyGetStone = 2
+        B.MB.HisGetStone = 1
         DropAt(B, MyBox(B), 5, 6)
         Check(B.MB.SendKomaData.StartsWith("SYOUGI_MSG6:"), "first move with MyColor 1 is not MSG6")
         WaitFor(Function() At(F, 13, 12) = "1", "move received")
         Check(F.MB.fCross AndAlso F.MB.TurnNo = 1, "cross or turn not set")
-        Check(F.MB.HisGetStorn = 2 AndAlso F.MB.MyGetStorn = 1, "capture counts not carried")
+        Check(F.MB.HisGetStone = 2 AndAlso F.MB.MyGetStone = 1, "capture counts not carried")
         DropAt(F, MyBox(F), 0, 0)
         WaitFor(Function() At(B, 18, 18) = "0", "reply received")
-        Check(B.MB.fCross AndAlso B.MB.TurnNo = 2 AndAlso B.MB.HisGetStorn = 1, "reply's turn or count wrong")
+        Check(B.MB.fCross AndAlso B.MB.TurnNo = 2 AndAlso B.MB.HisGetStone = 1, "reply's turn or count wrong")
         Check(At(B, 5, 6) = "1" AndAlso At(B, 15, 14) = "0", "B's board lost stones")
         F.MB.fVSave = False
         Check(IO.File.ReadAllLines(Kifu).Length = 2, "record does not hold both sides' moves")
