@@ -56,7 +56,7 @@ Partial Public Class MakeBan
     Private HisIshiba As Size       '相手の石場
     Private DragArea As Rectangle  'ドラッグエリア
     Private HisDragFlag As Boolean  '相手のコマドラッグフラグ
-    Private F As Boolean
+    Private fBanCreated As Boolean
     Private fNoSound As Boolean
     Public MyGetStone As Integer    '自分の取った石数
     Public HisGetStone As Integer   '相手の取った石数
@@ -154,20 +154,20 @@ Partial Public Class MakeBan
 
     Private Sub BlackEn(ByVal TargetDC As Integer, ByVal x As Integer, ByVal y As Integer, ByVal R As Integer)
 
-        Dim BrushColor As Integer
-        Dim PenColor As Integer
+        Dim hBrush As Integer
+        Dim hPen As Integer
 
-        BrushColor = WIN32API.CreateSolidBrush(0) ' 塗りつぶされた内部の色を指定(黒)
-        PenColor = WIN32API.CreatePen(0, 1, 0)    ' ペンを指定(色は黒、太さは1ピクセル)
+        hBrush = WIN32API.CreateSolidBrush(0) ' 塗りつぶされた内部の色を指定(黒)
+        hPen = WIN32API.CreatePen(0, 1, 0)    ' ペンを指定(色は黒、太さは1ピクセル)
 
-        WIN32API.SelectObject(TargetDC, PenColor)     ' デバイスコンテキストにペンオブジェクトと内部オブジェクトを選択
-        WIN32API.SelectObject(TargetDC, BrushColor)
+        WIN32API.SelectObject(TargetDC, hPen)     ' デバイスコンテキストにペンオブジェクトと内部オブジェクトを選択
+        WIN32API.SelectObject(TargetDC, hBrush)
 
         '楕円を描く
         WIN32API.Ellipse(TargetDC, x - R, y - R, x + R, y + R)
 
-        WIN32API.DeleteObject(PenColor)
-        WIN32API.DeleteObject(BrushColor)
+        WIN32API.DeleteObject(hPen)
+        WIN32API.DeleteObject(hBrush)
 
     End Sub
 
@@ -175,20 +175,20 @@ Partial Public Class MakeBan
 
         Dim i As Integer
         Dim j As Integer
-        Dim BrushColor As Integer
-        Dim PenColor As Integer
+        Dim hBrush As Integer
+        Dim hPen As Integer
         Dim T As WIN32API.POINTAPI
 
         Box(hMemhDC(0), 0, 0, FWidth, FHeight, WhiteColor, WhiteColor, 1)
-        BrushColor = WIN32API.CreateSolidBrush(BCL)         '塗りつぶされた内部の色を指定
-        PenColor = WIN32API.CreatePen(0, 2, 0)              'ペンを指定
+        hBrush = WIN32API.CreateSolidBrush(BCL)         '塗りつぶされた内部の色を指定
+        hPen = WIN32API.CreatePen(0, 2, 0)              'ペンを指定
 
-        WIN32API.SelectObject(TargetDC, PenColor)               'デバイスコンテキストにペンオブジェクトと内部オブジェクトを選択
-        WIN32API.SelectObject(TargetDC, BrushColor)
+        WIN32API.SelectObject(TargetDC, hPen)               'デバイスコンテキストにペンオブジェクトと内部オブジェクトを選択
+        WIN32API.SelectObject(TargetDC, hBrush)
 
         WIN32API.Rectangle(TargetDC, BanX, BanY, BanX + BanWidth, BanY + BanHeight)  '四角形を描く
-        PenColor = WIN32API.CreatePen(0, 1, 0)      'ペンを指定
-        WIN32API.DeleteObject(WIN32API.SelectObject(TargetDC, PenColor))  'デバイスコンテキストにペンオブジェクトを選択し、外れた太いペンを解放
+        hPen = WIN32API.CreatePen(0, 1, 0)      'ペンを指定
+        WIN32API.DeleteObject(WIN32API.SelectObject(TargetDC, hPen))  'デバイスコンテキストにペンオブジェクトを選択し、外れた太いペンを解放
 
         '碁盤外枠内ライン作成
         For i = 1 To 17
@@ -200,8 +200,8 @@ Partial Public Class MakeBan
             WIN32API.LineTo(TargetDC, BanX + BanWidth, BanY + i * KomaBanHeight)
         Next i
 
-        WIN32API.DeleteObject(PenColor)     '使い終わったペンを解放
-        WIN32API.DeleteObject(BrushColor)   '使い終わったブラシを解放
+        WIN32API.DeleteObject(hPen)     '使い終わったペンを解放
+        WIN32API.DeleteObject(hBrush)   '使い終わったブラシを解放
 
         ' Steps of 6 from 3 give 3, 9 and 15: nine star points.
         For i = 3 To 15 Step 6  'くろぽちを描く
@@ -224,21 +224,20 @@ Partial Public Class MakeBan
 
     End Sub
 
-    Private Sub Box(ByVal TargetDC As Integer, ByVal X1 As Integer, ByVal Y1 As Integer, ByVal X2 As Integer, ByVal Y2 As Integer, ByVal PColor As Integer, ByVal FillColor As Integer, ByVal Psize As Integer)
-        Dim BrushColor As Integer
-        Dim PenColor As Integer
+    Private Sub Box(ByVal TargetDC As Integer, ByVal X1 As Integer, ByVal Y1 As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal PColor As Integer, ByVal FillColor As Integer, ByVal Psize As Integer)
+        Dim hBrush As Integer
+        Dim hPen As Integer
 
-        BrushColor = WIN32API.CreateSolidBrush(FillColor)   '塗りつぶされた内部の色を指定
-        PenColor = WIN32API.CreatePen(0, Psize, PColor)      'ペンを指定
+        hBrush = WIN32API.CreateSolidBrush(FillColor)   '塗りつぶされた内部の色を指定
+        hPen = WIN32API.CreatePen(0, Psize, PColor)      'ペンを指定
 
-        WIN32API.SelectObject(TargetDC, PenColor)      'デバイスコンテキストにペンオブジェクトと内部オブジェクトを選択
-        WIN32API.SelectObject(TargetDC, BrushColor)
+        WIN32API.SelectObject(TargetDC, hPen)      'デバイスコンテキストにペンオブジェクトと内部オブジェクトを選択
+        WIN32API.SelectObject(TargetDC, hBrush)
 
-        ' X2 and Y2 are the width and height, not the far corner.
-        WIN32API.Rectangle(TargetDC, X1, Y1, X1 + X2, Y1 + Y2)    '四角形を描く
+        WIN32API.Rectangle(TargetDC, X1, Y1, X1 + Width, Y1 + Height)    '四角形を描く
 
-        WIN32API.DeleteObject(PenColor)      '使い終わったペンを解放
-        WIN32API.DeleteObject(BrushColor)      '使い終わったブラシを解放
+        WIN32API.DeleteObject(hPen)      '使い終わったペンを解放
+        WIN32API.DeleteObject(hBrush)      '使い終わったブラシを解放
 
     End Sub
 
@@ -257,15 +256,15 @@ Partial Public Class MakeBan
     '盤のリフレッシュ
     Public Sub BanRefresh()
 
-        ' When F is False the back buffers are not built yet. NewBanSetting and SetGoishi set it
-        ' False to force a full rebuild.
-        If F = True Then
+        ' When fBanCreated is False the back buffers are not built yet. NewBanSetting and SetGoishi
+        ' set it False to force a full rebuild.
+        If fBanCreated = True Then
             Reban()     'バックから元に戻す
             If fCross Then
                 DrawCross(hDC, NewSet.X, NewSet.Y)
             End If
         Else
-            F = True
+            fBanCreated = True
             CreateIgoBan(hMemhDC(0))        'バックグラウンドで作成
             BanForm.Refresh()
         End If
@@ -371,13 +370,13 @@ Partial Public Class MakeBan
 
     Private Sub DrawCross(ByVal TargetDC As Integer, ByVal x As Integer, ByVal y As Integer)
 
-        Dim PenColor As Integer
+        Dim hPen As Integer
         Dim X1, Y1 As Integer
         Dim T As WIN32API.POINTAPI
 
         ' COLORREF 65535 is yellow. The cross reaches 5 pixels each way from the intersection.
-        PenColor = WIN32API.CreatePen(0, 3, 65535)  'ペンを指定
-        WIN32API.SelectObject(TargetDC, PenColor)        'デバイスコンテキストにペンオブジェクトを選択
+        hPen = WIN32API.CreatePen(0, 3, 65535)  'ペンを指定
+        WIN32API.SelectObject(TargetDC, hPen)        'デバイスコンテキストにペンオブジェクトを選択
         X1 = BanX + KomaBanWidth * x - 5
         Y1 = BanY + KomaBanHeight * y
 
@@ -388,7 +387,7 @@ Partial Public Class MakeBan
         WIN32API.MoveToEx(TargetDC, X1, Y1, T)
         WIN32API.LineTo(TargetDC, X1, Y1 + 10)
 
-        WIN32API.DeleteObject(PenColor) '使い終わったペンを解放
+        WIN32API.DeleteObject(hPen) '使い終わったペンを解放
     End Sub
 
     Public Sub Reban()
@@ -495,7 +494,7 @@ Partial Public Class MakeBan
     End Sub
 
     Private Function GetTableXY(ByVal PX As Integer, ByVal PY As Integer, ByRef TN As WIN32API.POINTAPI, ByVal MyOrHis As Integer) As Boolean
-        Dim T3 As Boolean
+        Dim fEmpty As Boolean
 
         ' Adding half a cell before the integer division snaps to the nearest intersection. With
         ' BanX 20 and KomaBanWidth 30, PX 64 gives (64 + 15 - 20) \ 30 = 1.
@@ -503,10 +502,10 @@ Partial Public Class MakeBan
         TN.Y = (PY + (KomaBanHeight >> 1) - BanY) \ KomaBanHeight
         '置く場所にコマがないか？
         If Ban(TN.X, TN.Y) = 2 Then
-            T3 = True
+            fEmpty = True
             Ban(TN.X, TN.Y) = MyOrHis
         End If
-        Return T3
+        Return fEmpty
     End Function
 
     Public Sub NewBanSetting()
@@ -515,7 +514,7 @@ Partial Public Class MakeBan
         SenteGote = ""
         MyColor = 0
         HisColor = 1
-        F = False
+        fBanCreated = False
         TurnNo = 0
         fCross = False
         BanRefresh()
@@ -524,7 +523,7 @@ Partial Public Class MakeBan
     Public Sub SetGoishi(ByVal Num As Integer)
 
         MakeBanData()
-        F = False
+        fBanCreated = False
         fCross = False
         BanRefresh()
 
