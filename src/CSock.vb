@@ -1,6 +1,6 @@
 Imports System.Net
 Imports IGO.WIN32API
-Imports IGO.WInSock
+Imports IGO.WinSock
 
 Public Class CSock
     Public MySock As Integer
@@ -153,9 +153,9 @@ Public Class CSock
         ' Follows the hostent pointer to the first address in h_addr_list. A name that does not
         ' resolve gives -1, the same value as 255.255.255.255.
         If ptrHostent <> 0 Then
-            CopyMemoryII(hostent.h_name, ptrHostent, Len(hostent))
-            CopyMemoryII(ptrIPAddr, hostent.h_addr_list, 4)
-            CopyMemoryII(dwIPAddr, ptrIPAddr, hostent.h_length)
+            CopyMemory(hostent.h_name, ptrHostent, Len(hostent))
+            CopyMemory(ptrIPAddr, hostent.h_addr_list, 4)
+            CopyMemory(dwIPAddr, ptrIPAddr, hostent.h_length)
             GetMyLocalIPAddress = dwIPAddr
         Else
             GetMyLocalIPAddress = -1

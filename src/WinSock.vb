@@ -1,5 +1,5 @@
 'WinSock の宣言
-Public Module WInSock
+Public Module WinSock
 
     Public Structure WSADataType
         Public wVersion As Short
