@@ -58,7 +58,7 @@ Public Class CSock
         fServer = True
         SERVER = Dns.GetHostName
         ' Binds to the first address of the host's DNS entry, not to every interface.
-        Addr = CStr(Dns.GetHostEntry(SERVER).AddressList(0).ToString)
+        Addr = Dns.GetHostEntry(SERVER).AddressList(0).ToString
 
         ' PORT is read up to its first 0 entry, and ListenSock needs at least as many slots. When
         ' bind or listen fails, sockets already opened for earlier ports are closed as well.
@@ -72,7 +72,7 @@ Public Class CSock
             ' 2064. FRM must be set before this call.
             WSAAsyncSelect(ListenSock(i), FRM.Handle.ToInt32, 2064, 8)
             PORTINFO.sin_family = 2
-            PORTINFO.sin_port = CShort(htons(PORT(i)))
+            PORTINFO.sin_port = htons(PORT(i))
             PORTINFO.sin_addr = inet_addr(Addr)
             PORTINFO.sin_zero = StrDup(8, vbNullChar)
             ' 16 is the size of sockaddr_in.
@@ -133,7 +133,7 @@ Public Class CSock
 
         ServerAdd = GetHostByNameAlias(ServerAddress)
         ClientSock.sin_family = 2
-        ClientSock.sin_port = CShort(htons(PORTNUMBER))
+        ClientSock.sin_port = htons(PORTNUMBER)
         ClientSock.sin_addr = ServerAdd
         ClientSock.sin_zero = StrDup(8, "0")
         connect(MySock, ClientSock, 16)
@@ -339,7 +339,7 @@ err_recv:
 
     Public Sub SendWaveServerSock(ByVal Sock As Integer, ByVal Data() As Byte, ByVal Num As Integer, ByVal WaveNum As Integer)
 
-        Dim len As Integer, isend As Integer
+        Dim len As Integer
         Dim STData(BufPress + 2) As Byte
 
         ' The packet is a 2-byte header (Num, then WaveNum) followed by BufPress + 1 audio bytes,
@@ -349,12 +349,12 @@ err_recv:
         STData(0) = CByte(Num)
         STData(1) = CByte(WaveNum)
 
-        isend = send(Sock, STData(0), len, 0)
+        send(Sock, STData(0), len, 0)
 
     End Sub
     Public Sub SendWaveServer(ByVal Data() As Byte, ByVal Num As Integer, ByVal WaveNum As Integer)
 
-        Dim len As Integer, isend As Integer
+        Dim len As Integer
         Dim STData(BufPress + 2) As Byte
 
         len = BufPress + 2 + 1
@@ -362,7 +362,7 @@ err_recv:
         STData(0) = CByte(Num)
         STData(1) = CByte(WaveNum)
 
-        isend = send(MySock, STData(0), len, 0)
+        send(MySock, STData(0), len, 0)
 
     End Sub
     Public Sub SendStartDataSock(ByVal Sock As Integer, ByVal SendData As String)
@@ -408,7 +408,7 @@ err_recv:
     End Sub
     Public Sub RecvStartDataSock(ByVal Sock As Integer, ByRef RecvData As String)
 
-        Dim recvbuf(RECVSIZE) As Byte, senddata(RECVSIZE) As Byte
+        Dim recvbuf(RECVSIZE) As Byte
         Dim Data As Integer, sbuf As Integer, i As Integer, ret As Integer
 
         On Error GoTo err_recv
@@ -484,20 +484,15 @@ err_recv:
     End Function
 
     Public Function HWORD(ByVal integerValue As Integer) As Integer
-        Dim wrd As Integer
         ' Moves the upper 16 bits down, so &H12340000 gives &H1234.
-        wrd = (integerValue And &HFFFF0000) \ &H10000
-        HWORD = wrd
+        HWORD = (integerValue And &HFFFF0000) \ &H10000
     End Function
     Public Function AdrFileLoad(ByVal FNAME As String) As String
         ' Only the first line of the file is read. Any error returns Nothing.
         On Error GoTo err_load
-        Dim FName2 As String, Data As String
-        FName2 = Application.StartupPath & "\" & FNAME
-        FileOpen(1, FName2, OpenMode.Input)
-        Data = LineInput(1)
+        FileOpen(1, Application.StartupPath & "\" & FNAME, OpenMode.Input)
+        AdrFileLoad = LineInput(1)
         FileClose(1)
-        AdrFileLoad = Data
         Exit Function
 err_load:
         FileClose(1)

@@ -634,14 +634,12 @@ Partial Public Class MakeBan
 
     Public Function GetBanDataRev() As String
 
-        Dim PKD As String
         Dim X As Integer
         Dim Y As Integer
         SendKomaData = ""
         For Y = 18 To 0 Step -1
             For X = 18 To 0 Step -1
-                PKD = Ban(X, Y)
-                SendKomaData &= PKD
+                SendKomaData &= Ban(X, Y)
             Next
         Next
         TurnNo += 1
