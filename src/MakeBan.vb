@@ -333,10 +333,10 @@ Partial Public Class MakeBan
         ' (&H200000) gives 1, so 0 means the left button or none.
         ACF = (LRMouse >> &H15)     'LRを分離
         If ACF = 0 Then
-            If X >= 570 And X <= 570 + KomaWidth And Y >= BanY And Y < BanY + KomaHeight Then 'ドラッグするGoIshiを選択
+            If X >= MyIshiba.Width And X <= MyIshiba.Width + KomaWidth And Y >= BanY And Y < BanY + KomaHeight Then 'ドラッグするGoIshiを選択
                 W = True
             End If
-            If X >= 10 And X <= 42 And Y >= 543 And Y <= 575 Then       'Hisコマハンドリング
+            If X >= HisIshiba.Width And X <= HisIshiba.Width + KomaWidth And Y >= HisIshiba.Height And Y <= HisIshiba.Height + KomaHeight Then       'Hisコマハンドリング
                 W = True
                 ' HisDragFlag sends MouseDrag and SetStone to HisColor until the drop.
                 HisDragFlag = True
